@@ -1,0 +1,6 @@
+''' <summary>
+''' Counts a title once under each feature it has.
+''' </summary>
+Public Class clsFeatureStatistics
+    Inherits clsSingleListStatistics
+End Class
