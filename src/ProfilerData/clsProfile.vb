@@ -34,7 +34,7 @@ Namespace ProfilerData
             Subtitles = Texts(DVD.<Subtitles>.<Subtitle>)
             Tags = DVD.<Tags>.<Tag>.Select(Function(E) If(E.@FullName, "")).ToArray
             ProductionYear = Val(Text(DVD.<ProductionYear>))
-            ReviewMovie = Val(If(DVD.<Review>.@Film, ""))
+            ReviewMovie = Val(DVD.<Review>.@Film)
             BoxSetParent = Text(DVD.<BoxSet>.<Parent>)
             BoxSetContents = Texts(DVD.<BoxSet>.<Contents>.<Content>)
             SRP = Price(DVD.<SRP>)
