@@ -17,8 +17,9 @@ Public Class clsCastCrewStatistics
         If Cast Then
             People.Add(P.Actors)
         Else
-            Directors.Add(P.Credits.Where(Function(C) C.CreditType = "Direction").Select(Function(C) C.Name).ToArray)
-            People.Add(P.Credits.Where(Function(C) C.CreditType <> "Direction").Select(Function(C) C.Name).ToArray)
+            Dim IsDirector = P.Credits.ToLookup(Function(C) C.CreditType = "Direction", Function(C) C.Name)
+            Directors.Add(IsDirector(True).ToArray)
+            People.Add(IsDirector(False).ToArray)
         End If
     End Sub
 

@@ -12,10 +12,11 @@ Public Class StatisticsTests
         Dim Genres As New clsSingleListStatistics, Discs As New clsDiscStatistics
         Dim Features As New clsFeatureStatistics, Formats As New clsFormatStatistics
         Dim BoxSetParents As New clsCountStatistics
+        Dim Loaded As IEnumerable(Of clsProfile) = Await Profiles()
         For Pass As Integer = 1 To 2
             Ratings.Initialize() : Produced.Initialize() : Genres.Initialize() : Discs.Initialize()
             Features.Initialize() : Formats.Initialize() : BoxSetParents.Initialize()
-            For Each P As clsProfile In Await Profiles()
+            For Each P As clsProfile In Loaded
                 Ratings.AddData(P.Rating)
                 Produced.AddYear(P.ProductionYear)
                 Genres.Add(P.Genres)
